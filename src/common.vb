@@ -899,11 +899,11 @@ x10:
         ' to 7, the index Cmn_GetWeekSpellKanji expects.
         st.week = Microsoft.VisualBasic.DateAndTime.Weekday(CDate(Str(st.year) + "/" + Str(st.month) + "/" + Str(st.day)), FirstDayOfWeek.Sunday)
 
-        ' Only indexes 0 to 3 are read, newest first. A date must be strictly after an era's start
-        ' entry (ymdcmp > 0) to fall into it. So 1989/1/8 itself gives 昭和 with nen 1989-1926+1 =
-        ' 64, while 1989/1/9 gives 平成 1. The index-3 era is the newest one this can return.
+        ' Only indexes 0 to 3 are read, newest first. An era starts on its entry's date, so
+        ' 1989/1/7 gives 昭和 with nen 1989-1926+1 = 64, and 1989/1/8 gives 平成 1. The index-3 era is
+        ' the newest one this can return.
         For ih = 3 To 0 Step -1
-            If 0 < ymdcmp(st.year, st.month, st.day _
+            If 0 <= ymdcmp(st.year, st.month, st.day _
                     , base_year(ih), base_month(ih) _
                     , base_day(ih)) Then
                 st.gengo = base_gengou(ih)
@@ -915,7 +915,7 @@ x10:
             End If
         Next ih
 
-        ' Dates on or before the index-0 entry leave gengo, gen and nen unchanged and return
+        ' Dates before the index-0 entry leave gengo, gen and nen unchanged and return
         ' False. week has already been set.
         Cmn_GetWarekiData = False
 x999:
@@ -946,7 +946,7 @@ x999:
             Return False
         End If
         ' The era fields are recomputed from the western date, so they can differ from the input.
-        ' For example, H1/1/8 comes back as 昭和, following the strict start rule in
+        ' For example, H1/1/7 comes back as 昭和, since 平成 starts on 1989/1/8 in
         ' Cmn_GetWarekiData. st is only replaced when True is returned.
         Cmn_GetWarekiData(stbf)
         st = stbf
@@ -1259,6 +1259,7 @@ x999:
         If Cmn_isDate(st) = False Then
             Return False
         End If
+        Return True
     End Function
 
     Public Function Cmn_GetStringCSV(ByVal str As String _
@@ -1498,10 +1499,10 @@ x999:
                 End If
             Loop
             ' When the line filled up and the next character is "。", it is kept on this line, so
-            ' the line may be size+1 long. The test i < Len(str) means a "。" that is the very last
-            ' character is not pulled in. For example, "あいう。え" with size 3 gives "あいう。" and "え".
+            ' the line may be size+1 long, also when it is the very last character. For example,
+            ' "あいう。え" with size 3 gives "あいう。" and "え".
             If bKinsoku Then
-                If i < Len(str) Then
+                If i <= Len(str) Then
                     If Mid(str, i, 1) = "。" Then
                         buf2 = buf2 + Mid(str, i, 1)
                         i = i + 1

@@ -43,19 +43,27 @@ Public Class FormTests
         Return File.ReadAllText(Path.Combine(folder & "_html", name & ".html"), enc)
     End Function
 
-    ' Clicks html編集 on the main window and acts on the dialog once it is shown.
+    ' Clicks html編集 on the main window and acts on the dialog once it is shown. A failure closes
+    ' the dialog and is raised here, so that no error window keeps the test waiting.
     Private Sub EditHtml(frm As Form1, act As Action(Of Form2))
+        Dim failure As Exception = Nothing
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
                     Dim dialog As Form2 = Application.OpenForms.OfType(Of Form2)().FirstOrDefault()
                     If dialog Is Nothing Then Return
                     timer.Stop()
-                    act(dialog)
+                    Try
+                        act(dialog)
+                    Catch ex As Exception
+                        failure = ex
+                        dialog.Close()
+                    End Try
                 End Sub
             timer.Start()
             frm.Button1.PerformClick()
         End Using
+        If failure IsNot Nothing Then Throw failure
     End Sub
 
     <Fact>
