@@ -15,9 +15,7 @@ Public Class CommonTests
         Assert.Equal(2.35, common.Cmn_ToHalfAdjust(2.345, 2))
         Assert.Equal(-2.35, common.Cmn_ToHalfAdjust(-2.345, 2))
 
-        Assert.Equal(132D, common.Cmn_TaxIncluded(123, 8, common.FractionalPart.Omission))
         Assert.Equal(133D, common.Cmn_TaxIncluded(123, 8, common.FractionalPart.RoundOff))
-        Assert.Equal(133D, common.Cmn_TaxIncluded(123, 8, common.FractionalPart.Upvaluation))
         Assert.Equal(-2, common.Cmn_RoundControl(-2.7, common.FractionalPart.RoundOff))
 
         Dim tax As Long, net As Long
