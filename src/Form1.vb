@@ -65,6 +65,7 @@ Public Class Form1
         faozora = CheckBox1.Checked
 
         pathmain = TextBox2.Text
+        If Not IO.Directory.Exists(pathmain) Then Return False
         path1 = TextBox2.Text & "_temp"
         path2 = TextBox2.Text & "_html"
         '一時フォルダ作成
@@ -101,7 +102,7 @@ Public Class Form1
             'テキスト整理・行命令整理
 
             Try
-                Dim f As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\temp.txt", False, System.Text.Encoding.GetEncoding(65001))
+                Using f As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\temp.txt", False, System.Text.Encoding.GetEncoding(65001))
                 Dim result As UtfUnknown.DetectionResult = CharsetDetector.DetectFromFile(filename)
                 Dim enc As Encoding = Encoding.GetEncoding(932)
                 If Not result.Detected Is Nothing Then
@@ -146,11 +147,12 @@ Public Class Form1
                         End If
                     Loop
                 End Using
-                f.Close()
+                End Using
             Catch ex As Exception
+                GoTo UNEXEC
             End Try
             Try
-                Dim f As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\temp2.txt", False, System.Text.Encoding.GetEncoding(65001))
+                Using f As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\temp2.txt", False, System.Text.Encoding.GetEncoding(65001))
 
                 Using sr As New StreamReader(My.Application.Info.DirectoryPath & "\temp.txt", System.Text.Encoding.GetEncoding(65001))
                     Dim br2 As Boolean = False
@@ -180,11 +182,12 @@ Public Class Form1
                         End If
                     Loop
                 End Using
-                f.Close()
+                End Using
             Catch ex As Exception
+                GoTo UNEXEC
             End Try
             Try
-                Dim f As New System.IO.StreamWriter(path1 & "\" & clname, False, System.Text.Encoding.GetEncoding(65001))
+                Using f As New System.IO.StreamWriter(path1 & "\" & clname, False, System.Text.Encoding.GetEncoding(65001))
 
                 Using sr As New StreamReader(My.Application.Info.DirectoryPath & "\temp2.txt", System.Text.Encoding.GetEncoding(65001))
                     Dim br1 As Boolean = False
@@ -219,7 +222,7 @@ Public Class Form1
                         End If
                     Loop
                 End Using
-                f.Close()
+                End Using
 
             Catch ex As Exception
                 GoTo UNEXEC
@@ -237,7 +240,7 @@ UNEXEC:
         Dim bookname As String
 
         If faozora = False Then
-            modedirectorypath = pathmain
+            modedirectorypath = path1
         Else
             modedirectorypath = path1
         End If

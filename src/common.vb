@@ -10,7 +10,7 @@ Module common
 "    margin-bottom: 20px;" + vbCrLf +
 "}" + vbCrLf +
 "body {" + vbCrLf +
-" font-size: 1, 2em;" + vbCrLf +
+" font-size: 1.2em;" + vbCrLf +
 " background-size: cover;" + vbCrLf +
 " display: flex;" + vbCrLf +
 " justify-content: center;" + vbCrLf +
@@ -28,7 +28,7 @@ Module common
 " writing-mode: vertical-rl;" + vbCrLf +
 " max-width: 100vh;" + vbCrLf +
 " overflow-x: scroll;" + vbCrLf +
-" // for ios Safari Scroll" + vbCrLf +
+" /* for ios Safari Scroll */" + vbCrLf +
 " -webkit-overflow-scrolling: touch;" + vbCrLf +
 " background-color: rgba(255, 255, 255, 0.8);" + vbCrLf +
 " letter-spacing: 2px;" + vbCrLf +
@@ -339,7 +339,8 @@ Module common
 
         prev = 0
 
-        ' A leading "-" and at most one "." are allowed. Empty, "-" and "." alone all return True.
+        ' A leading "-" and at most one "." are allowed, and at least one digit is needed, so empty,
+        ' "-" and "." alone return False.
         For count = 1 To Len(str) Step 1
             If count = 1 And Left(str, 1) = "-" Then
                 '符号の可能性があるので見逃す
@@ -357,7 +358,7 @@ Module common
                 End Select
             End If
         Next
-        Com_IsSingle = True
+        Com_IsSingle = str Like "*#*"
     End Function
 
     Public Function Com_CheckClm(ByVal str As String, ByVal clm As Long) As Boolean
@@ -378,7 +379,7 @@ Module common
     End Function
 
 
-    Public Sub Com_CutSpace(ByVal buf As String _
+    Public Sub Com_CutSpace(ByRef buf As String _
                         , ByVal str As String)
         Dim x As Integer
 
@@ -433,16 +434,16 @@ Module common
 
     Public Const C_SOUND_PONNE As Integer = 0
     Declare Function MessageBeep Lib "user32" ( _
-                  ByVal wType As Long) As Long
+                  ByVal wType As Integer) As Integer
     Declare Function GetPrivateProfileString Lib "kernel32" _
                   Alias "GetPrivateProfileStringA" ( _
                   ByVal lpApplicationName As String, _
                   ByVal lpKeyName As String, _
                   ByVal lpDefault As String, _
                   ByVal lpReturnedString As String, _
-                  ByVal nSize As Long, _
+                  ByVal nSize As Integer, _
                   ByVal lpFileName As String) _
-                  As Long
+                  As Integer
     Public Const SND_ASYNC As Integer = &H1
     Public Const SND_LOOP As Integer = &H8
     Public Const SND_NODEFAULT As Integer = &H2
@@ -450,23 +451,23 @@ Module common
     Declare Function sndPlaySound Lib "winmm.dll" _
                   Alias "sndPlaySoundA" ( _
                    ByVal lpszSoundName As String, _
-                   ByVal uFlags As Long) _
-                   As Long
+                   ByVal uFlags As Integer) _
+                   As Integer
 
-    Public Const MB_ICONEXCLAMATION As Long = &H30&
+    Public Const MB_ICONEXCLAMATION As Integer = &H30&
 
     Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" _
            (ByVal lpApplicationName As String, _
             ByVal lpKeyName As String, _
             ByVal lpString As String, _
             ByVal lpFileName As String) _
-             As Long
+             As Integer
 
-    Declare Function ExitWindowsEx Lib "user32" (ByVal uFlags As Long, _
-                   ByVal dwReserved As Long) As Long
+    Declare Function ExitWindowsEx Lib "user32" (ByVal uFlags As Integer, _
+                   ByVal dwReserved As Integer) As Integer
 
     Declare Sub Sleep Lib "kernel32" _
-                  (ByVal dwMilliseconds As Long)
+                  (ByVal dwMilliseconds As Integer)
 
     Public Declare Function GetAsyncKeyState Lib "user32" _
                          (ByVal nVirtKey As Integer) As Integer
@@ -885,11 +886,11 @@ x10:
     End Function
 
     Public Function Cmn_GetWarekiData(ByRef st As ST_DATE) As Boolean
-        Dim base_year() As Integer = {1868, 1912, 1926, 1989, &H1E, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
-        Dim base_month() As Integer = {9, 7, &HC, 1, &H1E, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
-        Dim base_day() As Integer = {8, &H1E, &H19, 8, &H1E, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
-        Dim base_gengou() As String = {"明治", "大正", "昭和", "平成", CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
-        Dim base_gengou2() As String = {"M", "T", "S", "H", CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
+        Dim base_year() As Integer = {1868, 1912, 1926, 1989, 2019, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
+        Dim base_month() As Integer = {9, 7, &HC, 1, 5, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
+        Dim base_day() As Integer = {8, &H1E, &H19, 8, 1, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
+        Dim base_gengou() As String = {"明治", "大正", "昭和", "平成", "令和", CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
+        Dim base_gengou2() As String = {"M", "T", "S", "H", "R", CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
         Dim ih As Integer
 
         Cmn_GetWarekiData = True
@@ -899,10 +900,10 @@ x10:
         ' to 7, the index Cmn_GetWeekSpellKanji expects.
         st.week = Microsoft.VisualBasic.DateAndTime.Weekday(CDate(Str(st.year) + "/" + Str(st.month) + "/" + Str(st.day)), FirstDayOfWeek.Sunday)
 
-        ' Only indexes 0 to 3 are read, newest first. An era starts on its entry's date, so
-        ' 1989/1/7 gives 昭和 with nen 1989-1926+1 = 64, and 1989/1/8 gives 平成 1. The index-3 era is
-        ' the newest one this can return.
-        For ih = 3 To 0 Step -1
+        ' Only indexes 0 to 4 are read, newest first. An era starts on its entry's date, so
+        ' 1989/1/7 gives 昭和 with nen 1989-1926+1 = 64, 1989/1/8 gives 平成 1 and 2019/5/1 gives
+        ' 令和 1. The index-4 era is the newest one this can return.
+        For ih = 4 To 0 Step -1
             If 0 <= ymdcmp(st.year, st.month, st.day _
                     , base_year(ih), base_month(ih) _
                     , base_day(ih)) Then
@@ -922,8 +923,8 @@ x999:
     End Function
 
     Public Function Cmn_GetSeirekiData(ByRef st As ST_DATE) As Boolean
-        Dim base_year() As Integer = {1868, 1912, 1926, 1989, &H1E, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
-        Dim base_gengou2() As String = {"M", "T", "S", "H", CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
+        Dim base_year() As Integer = {1868, 1912, 1926, 1989, 2019, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
+        Dim base_gengou2() As String = {"M", "T", "S", "H", "R", CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
         Dim ih As Integer
         Dim flag As Boolean 'フラグtrueは見つけたよ
         Dim stbf As ST_DATE
@@ -933,7 +934,7 @@ x999:
 
         ' The loop does not exit on a match, but the letters are distinct, so at most one base
         ' year applies. For example, gen "H" with nen 31 gives 1989+30 = 2019.
-        For ih = 3 To 0 Step -1
+        For ih = 4 To 0 Step -1
             If base_gengou2(ih) = stbf.gen Then
                 flag = True
                 stbf.year = base_year(ih) + stbf.nen - 1
@@ -1198,8 +1199,8 @@ x999:
 
         Cmn_ClearDateStructure(st)
 
-        ' Only a failed CDate reaches x999 and returns False. After any successful conversion the
-        ' function returns True, with st holding the converted fields.
+        ' A failed CDate reaches x999 and returns False. After a successful conversion st holds the
+        ' converted fields, and the result is Cmn_isDate's.
         On Error GoTo x999
 
         dt = CDate(str)
@@ -1211,7 +1212,7 @@ x999:
         st.minute = dt.Minute
         st.second = dt.Second
         Cmn_GetYMDHMSFromString2 = Cmn_isDate(st)
-        Return True
+        Exit Function
 x999:
         Return False
     End Function

@@ -46,6 +46,7 @@ Public Class CommonTests
         Assert.False(common.Com_CheckClm("-999", 2))
         Assert.True(common.Com_CheckClm("1000", 2))
         Assert.True(common.Com_CheckClm("abc", 2))
+        Assert.True(common.Com_CheckClm("", 2))
         Assert.True(common.Com_CheckClm("5", 0))
     End Sub
 
@@ -101,11 +102,15 @@ Public Class CommonTests
         st.gen = "H" : st.nen = 31
         Assert.True(common.Cmn_GetSeirekiData(st))
         Assert.Equal({2019, 4, 30}, {st.year, st.month, st.day})
+        st.gen = "R" : st.nen = 6
+        Assert.True(common.Cmn_GetSeirekiData(st))
+        Assert.Equal("2024 令和", st.year & " " & st.gengo)
         st.gen = "X"
         Assert.False(common.Cmn_GetSeirekiData(st))
 
         Assert.Equal("2024/03/05(火)", common.Cmn_GetDateString("y/M/D(W)", 2024, 3, 5))
         Assert.Equal("平成1年1月9日 H01", common.Cmn_GetDateString("Gn年m月d日 gN", 1989, 1, 9))
+        Assert.Equal("令和1年5月1日 R01", common.Cmn_GetDateString("Gn年m月d日 gN", 2019, 5, 1))
         Assert.Equal("", common.Cmn_GetDateString("y/M/D", 2023, 2, 29))
 
         Assert.Equal("子", common.Cmn_Get12SpellKanji(2020))
@@ -191,6 +196,10 @@ Public Class CommonTests
         Dim line As String = "<a href=""x"">&'\" & vbTab
         common.cmn_SanitizeLine(line)
         Assert.Equal("＜a href=’x’＞＆’￥　　", line)
+
+        Dim cut As String = Nothing
+        common.Com_CutSpace(cut, " a b ")
+        Assert.Equal("ab", cut)
 
         Assert.Equal("YWJj", common.cmn_encode64("abc"))
         Assert.Equal("縦読み", common.cmn_decode64(common.cmn_encode64("縦読み")))

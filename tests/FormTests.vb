@@ -123,6 +123,8 @@ Public Class FormTests
             Assert.Contains("<meta charset=""" & charsets(i) & """ />", html)
             Assert.Contains("<p>" & text & "</p><p>" & text & "</p>", html)
         Next
+        Convert(False, 3)
+        Assert.Contains("<p>" & text & "</p><p>" & text & "</p>", Page("ame", Encoding.UTF8))
     End Sub
 
     <Fact>
@@ -144,6 +146,13 @@ Public Class FormTests
 
         Assert.StartsWith("エラー", status)
         Assert.False(Directory.Exists(folder & "_html"))
+
+        Using frm As New Form1
+            frm.Show()
+            frm.Button2.PerformClick()
+            Assert.StartsWith("エラー", frm.Label1.Text)
+        End Using
+        Assert.False(Directory.Exists("_temp"))
     End Sub
 
     <Fact>
