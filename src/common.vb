@@ -454,7 +454,7 @@ Module common
                    ByVal uFlags As Integer) _
                    As Integer
 
-    Public Const MB_ICONEXCLAMATION As Integer = &H30&
+    Public Const MB_ICONEXCLAMATION As Long = &H30&
 
     Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" _
            (ByVal lpApplicationName As String, _

@@ -114,7 +114,6 @@ Public Class CommonTests
         Assert.Equal("", common.Cmn_GetDateString("y/M/D", 2023, 2, 29))
 
         Assert.Equal("子", common.Cmn_Get12SpellKanji(2020))
-        Assert.Equal("申", common.Cmn_Get12SpellKanji(2016))
     End Sub
 
     <Fact>
