@@ -47,15 +47,10 @@ Public Class Form1
     End Sub
 
     Private Function cleanfname(sz As String) As String
-        Dim r As String
-        r = sz
-        Return r
+        Return sz
     End Function
     '事前・結果 作成
     Private Function exec2() As Boolean
-        Dim base(10) As String
-        Dim line(100) As String
-        Dim ichi(100) As Integer
         Dim temp As String
         Dim wline As String
         Dim line2 As Integer
@@ -236,17 +231,11 @@ UNEXEC:
     End Function
     Private Sub exec3()
         Dim lin As String
-        Dim modedirectorypath As String
         Dim bookname As String
 
-        If faozora = False Then
-            modedirectorypath = path1
-        Else
-            modedirectorypath = path1
-        End If
         'リストファイル作成
         FileOpen(1, My.Application.Info.DirectoryPath & "\text.txt", OpenMode.Output)
-        For Each filename As String In IO.Directory.GetFiles(modedirectorypath, "*.txt")
+        For Each filename As String In IO.Directory.GetFiles(path1, "*.txt")
             bookname = IO.Path.GetFileNameWithoutExtension(IO.Path.GetFileName(filename))
 
             PrintLine(1, bookname & ".html")

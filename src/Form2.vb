@@ -1,9 +1,6 @@
 Public Class Form2
 
     Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim mpath As String
-        mpath = My.Application.Info.DirectoryPath & "\css.txt"
-
         CssTextBox.Text = common.mycss
         JavaScriptTextBox.Text = common.MyJs
         BodyTextBox.Text = common.mybody

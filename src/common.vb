@@ -253,14 +253,10 @@ Module common
     Public Function Cmn_GetZeikomi(ByVal Zeikubun As Integer, ByVal zei As Integer, ByVal Kingaku As Long, ByRef zeigaku As Long, ByRef zeinuki As Long) As Long
         Dim dZei As Double
         Dim dKingaku As Double
-        Dim dZeigaku As Double
-        Dim dZeinuki As Double
         Dim lZeiKomi As Long
 
         dZei = zei
         dKingaku = Kingaku
-        dZeigaku = zeigaku
-        dZeinuki = zeinuki
 
         lZeiKomi = 0
 
