@@ -866,8 +866,8 @@ x10:
             wareki_base(wareki_entry).month = Val(Mid(ymd, 6, 2))
             wareki_base(wareki_entry).day = Val(Right(ymd, 2))
         Else
-            ' Two-digit years at or above &H50 get 1900 added, and lower ones get 2000.
-            If Val(Left(ymd, 2)) >= &H50 Then
+            ' Two-digit years at or above 80 get 1900 added, and lower ones get 2000.
+            If Val(Left(ymd, 2)) >= 80 Then
                 wareki_base(wareki_entry).year = Val(Left(ymd, 2)) + 1900
             Else
                 wareki_base(wareki_entry).year = Val(Left(ymd, 2)) + 2000
@@ -882,11 +882,11 @@ x10:
     End Function
 
     Public Function Cmn_GetWarekiData(ByRef st As ST_DATE) As Boolean
-        Dim base_year() As Integer = {1868, 1912, 1926, 1989, 2019, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
-        Dim base_month() As Integer = {9, 7, &HC, 1, 5, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
-        Dim base_day() As Integer = {8, &H1E, &H19, 8, 1, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
-        Dim base_gengou() As String = {"明治", "大正", "昭和", "平成", "令和", CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
-        Dim base_gengou2() As String = {"M", "T", "S", "H", "R", CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
+        Dim base_year() As Integer = {1868, 1912, 1926, 1989, 2019, 31, 30, 31, 31, 30, 31, 30, 31}
+        Dim base_month() As Integer = {9, 7, 12, 1, 5, 31, 30, 31, 31, 30, 31, 30, 31}
+        Dim base_day() As Integer = {8, 30, 25, 8, 1, 31, 30, 31, 31, 30, 31, 30, 31}
+        Dim base_gengou() As String = {"明治", "大正", "昭和", "平成", "令和", "31", "30", "31", "31", "30", "31", "30", "31"}
+        Dim base_gengou2() As String = {"M", "T", "S", "H", "R", "31", "30", "31", "31", "30", "31", "30", "31"}
         Dim ih As Integer
 
         Cmn_GetWarekiData = True
@@ -919,8 +919,8 @@ x999:
     End Function
 
     Public Function Cmn_GetSeirekiData(ByRef st As ST_DATE) As Boolean
-        Dim base_year() As Integer = {1868, 1912, 1926, 1989, 2019, &H1F, &H1E, &H1F, &H1F, &H1E, &H1F, &H1E, &H1F}
-        Dim base_gengou2() As String = {"M", "T", "S", "H", "R", CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1F), CStr(&H1E), CStr(&H1F), CStr(&H1E), CStr(&H1F)}
+        Dim base_year() As Integer = {1868, 1912, 1926, 1989, 2019, 31, 30, 31, 31, 30, 31, 30, 31}
+        Dim base_gengou2() As String = {"M", "T", "S", "H", "R", "31", "30", "31", "31", "30", "31", "30", "31"}
         Dim ih As Integer
         Dim flag As Boolean 'フラグtrueは見つけたよ
         Dim stbf As ST_DATE
