@@ -33,8 +33,8 @@ Public Class Form1
     Private Sub TextBox2_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBox2.DragDrop
         Dim fileName() As String = e.Data.GetData(DataFormats.FileDrop, False)
 
-        If IO.Directory.Exists(fileName(0).ToString) Then
-            TextBox2.Text = fileName(0).ToString
+        If IO.Directory.Exists(fileName(0)) Then
+            TextBox2.Text = fileName(0)
         End If
     End Sub
 
@@ -97,7 +97,7 @@ Public Class Form1
             'テキスト整理・行命令整理
 
             Try
-                Using f As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\temp.txt", False, System.Text.Encoding.GetEncoding(65001))
+                Using f As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\temp.txt", False, System.Text.Encoding.UTF8)
                 Dim result As UtfUnknown.DetectionResult = CharsetDetector.DetectFromFile(filename)
                 Dim enc As Encoding = Encoding.GetEncoding(932)
                 If Not result.Detected Is Nothing Then
@@ -147,9 +147,9 @@ Public Class Form1
                 GoTo UNEXEC
             End Try
             Try
-                Using f As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\temp2.txt", False, System.Text.Encoding.GetEncoding(65001))
+                Using f As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\temp2.txt", False, System.Text.Encoding.UTF8)
 
-                Using sr As New StreamReader(My.Application.Info.DirectoryPath & "\temp.txt", System.Text.Encoding.GetEncoding(65001))
+                Using sr As New StreamReader(My.Application.Info.DirectoryPath & "\temp.txt", System.Text.Encoding.UTF8)
                     Dim br2 As Boolean = False
 
                     Do While sr.Peek() >= 0
@@ -182,9 +182,9 @@ Public Class Form1
                 GoTo UNEXEC
             End Try
             Try
-                Using f As New System.IO.StreamWriter(path1 & "\" & clname, False, System.Text.Encoding.GetEncoding(65001))
+                Using f As New System.IO.StreamWriter(path1 & "\" & clname, False, System.Text.Encoding.UTF8)
 
-                Using sr As New StreamReader(My.Application.Info.DirectoryPath & "\temp2.txt", System.Text.Encoding.GetEncoding(65001))
+                Using sr As New StreamReader(My.Application.Info.DirectoryPath & "\temp2.txt", System.Text.Encoding.UTF8)
                     Dim br1 As Boolean = False
 
                     Do While sr.Peek() >= 0
@@ -276,7 +276,7 @@ UNEXEC:
                 Using sw As New IO.StreamWriter(Me.path2 & "\" & bookname & ".html", False, enc)
                     sw.Write(output)
 
-                    Using sr As New StreamReader(filename, System.Text.Encoding.GetEncoding(65001))
+                    Using sr As New StreamReader(filename, System.Text.Encoding.UTF8)
                         Do While sr.Peek() >= 0
                             Application.DoEvents()
 
