@@ -51,9 +51,9 @@ Public Class Form1
     End Function
     '事前・結果 作成
     Private Function exec2() As Boolean
-        Dim temp As String
+        Dim ch As String
         Dim wline As String
-        Dim line2 As Integer
+        Dim pos As Integer
         Dim lb As String
         Dim clname As String
 
@@ -113,26 +113,26 @@ Public Class Form1
                             f.Write(wline & vbCrLf)
                         Else
                             lb = ""
-                            For line2 = 1 To wline.Length
-                                temp = Mid(wline, line2, 1)
+                            For pos = 1 To wline.Length
+                                ch = Mid(wline, pos, 1)
                                 If br2 = False Then
                                     If br1 = True Then
-                                        If temp = "＃" Then
+                                        If ch = "＃" Then
                                             br2 = True
                                             br1 = False
                                         Else
-                                            lb = lb & "［" & temp
+                                            lb = lb & "［" & ch
                                             br1 = False
                                         End If
                                     Else
-                                        If temp = "［" Then
+                                        If ch = "［" Then
                                             br1 = True
                                         Else
-                                            lb = lb & temp
+                                            lb = lb & ch
                                         End If
                                     End If
                                 Else
-                                    If temp = "］" Then
+                                    If ch = "］" Then
                                         br2 = False
                                     End If
                                 End If
@@ -158,16 +158,16 @@ Public Class Form1
                             f.Write(wline & vbCrLf)
                         Else
                             lb = ""
-                            For line2 = 1 To wline.Length
-                                temp = Mid(wline, line2, 1)
+                            For pos = 1 To wline.Length
+                                ch = Mid(wline, pos, 1)
                                 If br2 = False Then
-                                    If temp = "<" Then
+                                    If ch = "<" Then
                                         br2 = True
                                     Else
-                                        lb = lb & temp
+                                        lb = lb & ch
                                     End If
                                 Else
-                                    If temp = ">" Then
+                                    If ch = ">" Then
                                         br2 = False
                                     End If
                                 End If
@@ -195,17 +195,17 @@ Public Class Form1
                         Else
                             wline = wline.Replace("</center>", "").Replace("<center>", "")
                             lb = ""
-                            For line2 = 1 To wline.Length
-                                temp = Mid(wline, line2, 1)
+                            For pos = 1 To wline.Length
+                                ch = Mid(wline, pos, 1)
                                 If br1 = False Then
-                                    If temp = "《" Then
+                                    If ch = "《" Then
                                         br1 = True
-                                    ElseIf temp = "｜" Then
+                                    ElseIf ch = "｜" Then
                                     Else
-                                        lb = lb & temp
+                                        lb = lb & ch
                                     End If
                                 Else
-                                    If temp = "》" Then
+                                    If ch = "》" Then
                                         br1 = False
                                     End If
                                 End If
